@@ -119,9 +119,9 @@ Module MdlAsm
 
                         For iprop = 0 To InfArray.Length - 1
                             ' GetProperties without DeclaredOnly also returns properties from base
-                            ' classes. Only properties whose declaring type prints the same as
-                            ' fullName are kept.
-                            If InfArray(iprop).DeclaringType.ToString = aClassInfo.fullName Then
+                            ' classes. Only properties whose declaring type has the same full name,
+                            ' with '+' turned into '.' for nested classes, are kept.
+                            If InfArray(iprop).DeclaringType.FullName.Replace("+", ".") = aClassInfo.fullName Then
                                 aPropInfo = New ClsFieldInfo
                                 aPropInfo.type = "C"c
                                 aPropInfo.classname = aClassInfo.fullName

@@ -36,8 +36,6 @@ Public Class FrmMain
         tssMsg2.Text = String.Empty
         tssProgress.Visible = False
 
-        SetControlsEnabled(False)
-
         ' ドキュメント生成処理を実行し、ドキュメント生成に失敗した場合は
         ' メッセージ リストに登録されたメッセージを表示します。
         If GenerateDocumentMain() = False Then
@@ -90,6 +88,8 @@ Public Class FrmMain
             ' メッセージをステータス バーに表示します。
             DisplayStatusMessage("入力項目をチェックします...")
             If CheckItem() = False Then Return False
+            ' Controls are disabled only after the check, so that it can focus the field in error.
+            SetControlsEnabled(False)
 
             ' クラス名前空間リストを初期化します。
             gNamespaceList = New List(Of typNamespaceInfo)

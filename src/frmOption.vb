@@ -127,6 +127,79 @@ Public Class FrmOption
         rdbSortByClass.Checked = Not DoSortByFile
     End Sub
     ''' <summary>
+    ''' 設定ファイルからオプションを取得する
+    ''' </summary>
+    Public Sub LoadProfile()
+        With My.Settings
+            GenSubFolder = .genSubFolder
+            DoSort = .doSort
+            DoAnalyzeAutoGen = .doAnalyzeAutoGen
+            DoGenClassListDoc = .doGenClassListDoc
+            ClassListTemplate = .tplClassListFile
+            ClassListIndexSheetName = .tplClassListSheetName
+            ClassListFileName = .genClassListDocFileName
+            DoGenClassHierarchy = .DoGenClassHierarchy
+            DoGenClassSpecDoc = .DoGenClassSpecDoc
+            ClassSpecTemplate = .tplClassDocFile
+            ClassSpecIndexSheetName = .tplClassDocIndexSheetName
+            ClassSpecMethodSheetName = .tplClassMethodSheetName
+            ClassSpecFileName = .genClassDocFileName
+            DoGenClassVer = .DoGenClassVer
+            DoGenClassMethod = .DoGenClassMethod
+            DoGenClassEvent = .DoGenClassEvent
+            DoGenClassSubClass = .DoGenClassSubClass
+            DoGenClassCallClass = .DoGenClassCallClass
+            DoGenClassCalledClass = .DoGenClassCalledClass
+            DoGenClassRefVer = .DoGenClassRefVer
+            DoGenClassReference = .DoGenClassReference
+            AlarmRefChar = .referenceAlarmChar
+            DoGenMethodDoc = .DoGenMethodDoc
+            DoGenMethodRefVer = .DoGenMethodRefVer
+            DoGenMethodCallMethod = .DoGenMethodCallMethod
+            DoGenMethodCalledMethod = .DoGenMethodCalledMethod
+            DoGenMethodHierarchy = .DoGenMethodHierarchy
+            DoGenMethodSource = .DoGenMethodSource
+            DoSortByFile = .DoSortByFile
+        End With
+    End Sub
+    ''' <summary>
+    ''' オプションを設定ファイルに保存する
+    ''' </summary>
+    Public Sub saveProfile()
+        With My.Settings
+            .genSubFolder = GenSubFolder
+            .doSort = DoSort
+            .doAnalyzeAutoGen = DoAnalyzeAutoGen
+            .doGenClassListDoc = DoGenClassListDoc
+            .tplClassListFile = ClassListTemplate
+            .tplClassListSheetName = ClassListIndexSheetName
+            .genClassListDocFileName = ClassListFileName
+            .DoGenClassHierarchy = DoGenClassHierarchy
+            .DoGenClassSpecDoc = DoGenClassSpecDoc
+            .tplClassDocFile = ClassSpecTemplate
+            .tplClassDocIndexSheetName = ClassSpecIndexSheetName
+            .tplClassMethodSheetName = ClassSpecMethodSheetName
+            .genClassDocFileName = ClassSpecFileName
+            .DoGenClassVer = DoGenClassVer
+            .DoGenClassMethod = DoGenClassMethod
+            .DoGenClassEvent = DoGenClassEvent
+            .DoGenClassSubClass = DoGenClassSubClass
+            .DoGenClassCallClass = DoGenClassCallClass
+            .DoGenClassCalledClass = DoGenClassCalledClass
+            .DoGenClassRefVer = DoGenClassRefVer
+            .DoGenClassReference = DoGenClassReference
+            .referenceAlarmChar = AlarmRefChar
+            .DoGenMethodDoc = DoGenMethodDoc
+            .DoGenMethodRefVer = DoGenMethodRefVer
+            .DoGenMethodCallMethod = DoGenMethodCallMethod
+            .DoGenMethodCalledMethod = DoGenMethodCalledMethod
+            .DoGenMethodHierarchy = DoGenMethodHierarchy
+            .DoGenMethodSource = DoGenMethodSource
+            .DoSortByFile = DoSortByFile
+            .Save()
+        End With
+    End Sub
+    ''' <summary>
     ''' ダイアログの表示からオプションを設定する
     ''' </summary>
     Public Sub SaveOption()

@@ -945,7 +945,7 @@ Module MdlExcel
                 ' A class not in gClassList gets plain text and no link, since no document is made
                 ' for it.
                 If getClassInfo(gClassList, classname, selectClass) = False Then
-                    xlbook.ActiveSheet.selection.value = display
+                    xlapp.Selection.Value = display
                 Else
                     'クラスシートを選択するためのアドレス文字列を生成する
                     If imethod < 0 Then
