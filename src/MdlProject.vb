@@ -1989,8 +1989,9 @@ L1:
                                  & classname & ")が見つかりませんでした。" _
                                  )
                             skiperrorStatement(sourceinfo, decword)
-                            sourceinfo.classinfoLists.Add(Nothing)
                         End If
+                        ' On every pass, so that its End line pops a list as for a found type.
+                        sourceinfo.classinfoLists.Add(Nothing)
                     End If
 
                     ' enumだったら

@@ -75,7 +75,7 @@ Public Class FrmMain
         btnAsm.Enabled = enabled
         btnProject.Enabled = enabled
         btnGenFolder.Enabled = enabled
-        cmbCode.Enabled = enabled
+        cmbCode.Enabled = enabled And txtProject.Text.Trim() <> String.Empty
         btnOption.Enabled = enabled
 
     End Sub
@@ -729,7 +729,14 @@ Public Class FrmMain
         tssProgress.Visible = False
 
         If chkAutoClose.Checked = True And hasFoundError = True Then
-            Me.Close()
+            ' This handler can run inside the Application.DoEvents of a progress report, and Mono
+            ' loses the exit of a main form closed there, so a timer closes it from the message loop.
+            Dim closer As New Timer With {.Interval = 100}
+            AddHandler closer.Tick, Sub()
+                                        closer.Dispose()
+                                        Me.Close()
+                                    End Sub
+            closer.Start()
         End If
 
     End Sub

@@ -4,6 +4,7 @@ Public Class JobTests
     <Fact>
     Public Sub J1_StartRestoresTheSavedProfile()
         Dim folder As String = Fresh()
+        ForgetSavedSettings()
         Settings.frmtxtProject = SampleProject
         Settings.frmtxtAsm = Path.Combine(folder, "Other.exe")
         Settings.frmtxtnamespace = "Sample.Other"
@@ -11,6 +12,8 @@ Public Class JobTests
         Settings.frmCmbCode = "shift-jis"
         Settings.Save()
         Settings.Reload()
+        ' The options, never assigned on a first start, keep their defaults through the save.
+        Assert.Equal("HpDoc_%", Settings.genSubFolder)
         Using frm As FrmMain = ShowMain()
             Assert.Equal(SampleProject, frm.txtProject.Text)
             Assert.Equal(Path.Combine(folder, "Other.exe"), frm.txtAsm.Text)
@@ -56,6 +59,7 @@ Public Class JobTests
             Assert.Equal("アセンブリファイル名を指定してください。" & vbCrLf, Assert.Single(watcher.Messages))
             Assert.Same(frm.txtAsm, frm.ActiveControl)
             Assert.True(frm.btnGen.Enabled)
+            Assert.False(frm.cmbCode.Enabled)
         End Using
         Assert.Empty(Directory.GetFileSystemEntries(folder))
     End Sub
@@ -137,6 +141,9 @@ Public Class JobTests
                      {1, 4, 5, 6}.Select(Function(i) form1.Text("2", "Msource", i)))
         Assert.Equal({"Describe", "ShowTotal"}, {1, 2}.Select(Function(i) form1.Text("2", "MMmethod", i)))
         Assert.Equal("btnRun_Click", form1.Text("5", "MNmethod", 1))
+        Assert.Equal("Shows the running total", form1.Text("目次", "CMSummary", 5))
+        ' Form1_Load calls Add with three arguments: that overload alone.
+        Assert.Equal({"Form1_Load", "Calculator.Add[3]", ""}, form1.Shapes("3").Select(Function(s) s.@Text))
         Assert.Equal({"btnRun_Click", "MdlUtil.Describe", "ShowTotal", "MdlUtil.Swap", "", "", ""}, form1.Shapes("2").Select(Function(s) s.@Text))
 
         ' MdlUtil has no fields: that section is gone and the matrix title reaches the methods.

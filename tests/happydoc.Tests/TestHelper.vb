@@ -37,6 +37,17 @@ Friend Module TestHelper
         Return folder
     End Function
 
+    ''' <summary>Removes the settings that the test host saved, as before a first start.</summary>
+    Public Sub ForgetSavedSettings()
+        Dim local As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
+        For Each company As String In Directory.GetDirectories(local)
+            For Each saved As String In Directory.GetDirectories(company, "happydoc.Tests*")
+                Directory.Delete(saved, True)
+            Next
+        Next
+        Settings.Reload()
+    End Sub
+
     ''' <summary>The main window, loaded as the program shows it.</summary>
     Public Function ShowMain() As FrmMain
         Dim frm As New FrmMain()
