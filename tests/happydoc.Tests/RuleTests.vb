@@ -99,6 +99,23 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub ClassesWithoutSourceAreDropped()
+        Dim folder As String = Fresh()
+        LoadSample()
+        For Each name As String In {"Calculator.vb", "Form1.vb"}
+            File.Copy(Path.Combine(SampleDir, name), Path.Combine(folder, name))
+        Next
+        Dim project As String = Path.Combine(folder, "Part.vbproj")
+        File.WriteAllText(project, "<Project><ItemGroup><Compile Include=""Form1.vb"" /><Compile Include=""Calculator.vb"" /></ItemGroup></Project>")
+        Assert.True(GetProjectMemberList(project, True))
+        Using frm As FrmMain = ShowMain()
+            frm.AnalyzeSourceMain()
+        End Using
+        Assert.Equal({"Sample.Calculator", "Sample.Form1"}, gClassList.Select(Function(c) c.fullName))
+        Assert.Single(gClassList(0).subClassList)
+    End Sub
+
+    <Fact>
     Public Sub OptionsRefuseAnEmptyRunAndAnUnfilledCrossReference()
         Fresh()
         Using opt As New FrmOption(), watcher As New DialogWatcher()
