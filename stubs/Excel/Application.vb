@@ -130,12 +130,6 @@ Namespace Excel
                 Return List(CInt(Index) - 1)
             End Get
         End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
     End Class
 
 End Namespace

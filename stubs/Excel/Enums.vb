@@ -4,7 +4,6 @@ Namespace Excel
 
     Public Enum XlCutCopyMode
         xlCopy = 1
-        xlCut = 2
     End Enum
 
     Public Enum XlDirection
@@ -43,7 +42,6 @@ Namespace Office
 
     Public Enum MsoTriState
         msoTrue = -1
-        msoFalse = 0
     End Enum
 
 End Namespace
