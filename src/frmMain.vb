@@ -732,13 +732,16 @@ Public Class FrmMain
             ' This handler can run inside the Application.DoEvents of a progress report, and Mono
             ' loses the exit of a main form closed there, so a timer closes it from the message loop.
             Dim closer As New Timer With {.Interval = 100}
-            AddHandler closer.Tick, Sub()
-                                        closer.Dispose()
-                                        Me.Close()
-                                    End Sub
+            AddHandler closer.Tick, AddressOf CloseAfterRun
             closer.Start()
         End If
 
+    End Sub
+
+    ''' <summary>生成後に本画面を閉じるタイマーのイベント</summary>
+    Private Sub CloseAfterRun(ByVal sender As Object, ByVal e As System.EventArgs)
+        DirectCast(sender, Timer).Dispose()
+        Me.Close()
     End Sub
 
     ''' <summary>Formのクローズ時にバックグラウンドワーカーの稼働状況を調べ、
