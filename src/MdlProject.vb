@@ -1214,7 +1214,7 @@ L1:
     ''' <param name="sourceinfo">ソース情報</param>
     ''' <returns>True:処理正常終了、False:異常検出</returns>
     ''' <remarks></remarks>
-    Public Function searchMethodList(ByVal mlist As List(Of ClsMethodInfo), ByVal method As String, ByVal sourceinfo As typSourceInfo, ByVal argnum As Integer) As Boolean
+    Public Function searchMethodList(ByVal mlist As List(Of ClsMethodInfo), ByVal method As String, ByRef sourceinfo As typSourceInfo, ByVal argnum As Integer) As Boolean
 
         ' Only the last segment of a dotted name can be a method; earlier segments must be fields.
         If sourceinfo.itokens <> sourceinfo.tokens.Length - 1 Then
@@ -3020,7 +3020,7 @@ L1:
         End While
 
         If nextobj.nextObj IsNot Nothing Then
-            checknextobject(nextobj.nextObj, sourceinfo, badr)
+            checknextobject(nextobj, sourceinfo, badr)
         End If
 
         Return True

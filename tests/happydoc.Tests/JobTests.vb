@@ -129,8 +129,8 @@ Public Class JobTests
         Assert.Equal({"Calculator", "MdlUtil", "Form1"}, {1, 2, 3}.Select(Function(i) list.Text("目次", "Name", i)))
         Assert.Equal({"Calculator.vb", "Common.vb", "Form1.vb"}, {1, 2, 3}.Select(Function(i) list.Text("目次", "FileName", i)))
         Assert.Equal("*", list.Text("目次", "StartUp", 3))
-        ' The root, three classes and the calls Form1 makes.
-        Assert.Equal({"Sample", "Calculator", "MdlUtil", "Form1", "", "", ""}, list.Shapes("目次").Select(Function(s) s.@Text))
+        ' The root, three classes and the calls Form1 and MdlUtil make.
+        Assert.Equal({"Sample", "Calculator", "MdlUtil", "Form1", "", "", "", ""}, list.Shapes("目次").Select(Function(s) s.@Text))
 
         Dim form1 As New SavedBook(Path.Combine(output, "(3)Form1.xls"))
         Assert.Equal({"btnRun.Click", "btnRun_Click"}, {"CEevent", "CEmethod"}.Select(Function(key) form1.Text("目次", key, 1)))
@@ -142,9 +142,11 @@ Public Class JobTests
         Assert.Equal({"Describe", "ShowTotal"}, {1, 2}.Select(Function(i) form1.Text("2", "MMmethod", i)))
         Assert.Equal("btnRun_Click", form1.Text("5", "MNmethod", 1))
         Assert.Equal("Shows the running total", form1.Text("目次", "CMSummary", 5))
+        ' LastResult is reached through the type that WithResult returns.
+        Assert.Equal({"Sample.Calculator", "LastResult"}, {"MRClass", "MRName"}.Select(Function(key) form1.Text("5", key, 2)))
         ' Form1_Load calls Add with three arguments: that overload alone.
         Assert.Equal({"Form1_Load", "Calculator.Add[3]", ""}, form1.Shapes("3").Select(Function(s) s.@Text))
-        Assert.Equal({"btnRun_Click", "MdlUtil.Describe", "ShowTotal", "MdlUtil.Swap", "", "", ""}, form1.Shapes("2").Select(Function(s) s.@Text))
+        Assert.Equal({"btnRun_Click", "MdlUtil.Describe", "ShowTotal", "MdlUtil.Swap", "MdlUtil.WithResult", "", "", "", ""}, form1.Shapes("2").Select(Function(s) s.@Text))
 
         ' MdlUtil has no fields: that section is gone and the matrix title reaches the methods.
         Dim util As New SavedBook(Path.Combine(output, "(2)MdlUtil.xls"))

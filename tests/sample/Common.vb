@@ -18,4 +18,11 @@ Module MdlUtil
     Public Sub Unused()
     End Sub
 
+    ''' <summary>A calculator holding a result.</summary>
+    Public Function WithResult(ByVal result As Integer) As Calculator
+        Dim calc As New Calculator
+        calc.LastResult = result
+        Return calc
+    End Function
+
 End Module

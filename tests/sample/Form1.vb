@@ -28,6 +28,7 @@ Public Class Form1
     Private Sub ShowTotal()
         Dim total As Integer = 0
         MdlUtil.Swap(total, clickCount)
+        clickCount = MdlUtil.WithResult(total).LastResult
     End Sub
 
 End Class
