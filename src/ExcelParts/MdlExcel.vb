@@ -10,8 +10,8 @@ Module MdlExcel
         Dim xlbook As Excel.Workbook
         Dim xlbooks As Excel.Workbooks
 
-        ' The function returns True unless the template is missing, the copy fails, or the sheet
-        ' build throws. Each of these adds lines to gMessagelist for the caller to show.
+        ' The function returns True unless the template is missing, the copy fails, or Excel or the
+        ' sheet build throws. Each of these adds lines to gMessagelist for the caller to show.
         GenerateExcelClassListDocumentFile = True
         Try
             'ドキュメントファイルを生成するフォルダが存在しない場合
@@ -54,11 +54,11 @@ Module MdlExcel
             'エクセル生成
             xlapp = New Excel.Application
             xlbooks = xlapp.Workbooks
-            xlbook = xlbooks.Open(genName)
 
             Try
+                xlbook = xlbooks.Open(genName)
                 'クラス一覧表の生成
-                GenerateClassListSheet(xlbook, xlapp, name, nmspace, dooutputdetail)
+                GenerateExcelClassListDocumentFile = GenerateClassListSheet(xlbook, xlapp, name, nmspace, dooutputdetail)
 
                 ' Alerts are off so that Save shows no prompt, since no one can answer one in this
                 ' process.
@@ -72,7 +72,7 @@ Module MdlExcel
                 GenerateExcelClassListDocumentFile = False
             Finally
                 'Excelの開放
-                xlbook.Close(False)
+                If xlbook IsNot Nothing Then xlbook.Close(False)
                 MRComObject(xlbook)
                 MRComObject(xlbooks)
                 xlapp.Quit()
@@ -84,6 +84,7 @@ Module MdlExcel
             gMessagelist.Add("クラス一覧表生成処理中に次の例外が発生しました。")
             gMessagelist.Add(ex.Message.ToString)
             gmessageStyle = MsgBoxStyle.Critical
+            GenerateExcelClassListDocumentFile = False
         End Try
     End Function
 
@@ -221,6 +222,7 @@ Module MdlExcel
         Catch ex As Exception
             gMessagelist.Add("クラス一覧表シート作成処理で例外が発生しました。")
             gMessagelist.Add(ex.Message.ToString)
+            Return False
         Finally
             MRComObject(xlsheet)
         End Try
@@ -284,9 +286,9 @@ Module MdlExcel
             'エクセル生成
             xlapp = New Excel.Application
             xlbooks = xlapp.Workbooks
-            xlbook = xlbooks.Open(genName)
 
             Try
+                xlbook = xlbooks.Open(genName)
                 'クラス仕様書シートの生成
                 If GenerateClassDocumentSheet(xlbook, idx, classlist, xlapp, selectSheetIdx, My.Settings.tplClassDocIndexSheetName, False, dosort, dooutputdetail, genClassDocFileName) Then
                     'メソッド詳細シートの生成
@@ -327,6 +329,8 @@ Module MdlExcel
                     xlbook.Worksheets.Item(My.Settings.tplClassMethodSheetName).delete()
                     xlbook.Save()
                     xlapp.DisplayAlerts = True
+                Else
+                    GenerateExcelClassDocumentFile = False
                 End If
                 '成功
 
@@ -338,7 +342,7 @@ Module MdlExcel
                 GenerateExcelClassDocumentFile = False
             Finally
                 'Excelの開放
-                xlbook.Close(False)
+                If xlbook IsNot Nothing Then xlbook.Close(False)
                 MRComObject(xlbook)
                 MRComObject(xlbooks)
                 xlapp.Quit()
@@ -350,6 +354,7 @@ Module MdlExcel
             gMessagelist.Add("クラス仕様書生成処理中に次の例外が発生しました。" & "[" & idx & "]")
             gMessagelist.Add(ex.Message.ToString)
             gmessageStyle = MsgBoxStyle.Critical
+            GenerateExcelClassDocumentFile = False
         End Try
     End Function
 
@@ -1180,11 +1185,14 @@ Module MdlExcel
     'メソッドのアクセス修飾子
     Public Function GetMethodAttributeShortName(ByVal attrib As System.Reflection.MethodAttributes) As String
         ' The access part of MethodAttributes is a number, not independent flags, so the order of
-        ' tests matters. Public (6) holds Family's bit and Assembly (3) holds Private's bit, so
-        ' each is tested before the value whose bits it contains. Family-and-assembly (2) matches
-        ' none of the tests and returns an empty string.
+        ' tests matters. Public (6) holds Family's bit, and Assembly (3) and Family-or-assembly
+        ' (5) hold Private's bit, so each is tested before the value whose bits it contains.
+        ' Family-and-assembly (2) matches none of the tests and returns an empty string.
         If (attrib And System.Reflection.MethodAttributes.Public) = System.Reflection.MethodAttributes.Public Then
             Return "Public"
+        End If
+        If (attrib And System.Reflection.MethodAttributes.MemberAccessMask) = System.Reflection.MethodAttributes.FamORAssem Then
+            Return "Protected Friend"
         End If
         If (attrib And System.Reflection.MethodAttributes.Assembly) = System.Reflection.MethodAttributes.Assembly Then
             Return "Friend"
@@ -1213,6 +1221,9 @@ Module MdlExcel
         ' applies.
         If (attrib And System.Reflection.FieldAttributes.Public) = System.Reflection.FieldAttributes.Public Then
             Return "Public"
+        End If
+        If (attrib And System.Reflection.FieldAttributes.FieldAccessMask) = System.Reflection.FieldAttributes.FamORAssem Then
+            Return "Protected Friend"
         End If
         If (attrib And System.Reflection.FieldAttributes.Assembly) = System.Reflection.FieldAttributes.Assembly Then
             Return "Friend"
@@ -2180,9 +2191,9 @@ Module MdlExcel
         End If
 
         ' A node already in the list keeps the deepest level at which it has been reached. If it
-        ' is met again at a deeper level, its level is raised and its calls are walked again. If
-        ' it is met at the same or a shallower level, it is only linked as a child and not walked
-        ' again.
+        ' is met again at a deeper level, its level is raised and its calls are walked again,
+        ' without linking a child twice. If it is met at the same or a shallower level, it is
+        ' only linked as a child and not walked again.
         If hierarchy.level < level Then
             hierarchy.level = level
         ElseIf level <> 0 Then
@@ -2207,7 +2218,7 @@ Module MdlExcel
 
                 id = setMethodHierarchy(hlist, mlist(i), hierarchy.level + 1, maxlevel, classname)
 
-                If id >= 0 Then
+                If id >= 0 AndAlso hierarchy.childIndex.IndexOf(id) < 0 Then
                     hierarchy.childIndex.Add(id)
                     hlist(idxspare) = hierarchy
                 End If
