@@ -90,7 +90,8 @@ Module MdlAsm
                                        BindingFlags.NonPublic)
 
                         'フィールド情報の抽出
-                        FieldArray = ntype.GetFields(BindingFlags.Instance Or
+                        FieldArray = ntype.GetFields(BindingFlags.DeclaredOnly Or
+                                                             BindingFlags.Instance Or
                                                              BindingFlags.Static Or
                                                              BindingFlags.Public Or
                                                              BindingFlags.NonPublic)

@@ -792,6 +792,7 @@ Public Class FrmMain
     Private Sub btnOption_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOption.Click
         Dim opt As New FrmOption
         opt.ShowDialog()
+        opt.Dispose()
 
     End Sub
 

@@ -248,8 +248,9 @@ Public Class FrmOption
     End Sub
 
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
-        ' Closes without SaveOption, so the fields keep the values loaded in LoadForm and the
-        ' edits are discarded.
+        ' Closes without SaveOption, and reads the profile again in case 既定値に戻す reset the
+        ' fields, so they keep the values loaded in LoadForm and the edits are discarded.
+        LoadProfile()
         Close()
     End Sub
 
@@ -394,7 +395,7 @@ Public Class FrmOption
     ''' ソート順指定チェックボックスをクリックしたとき
     ''' </summary>
     Private Sub chkSort_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkSort.CheckedChanged
-        enabledControls_chkSort(chkSort.Checked)
+        enabledControls_chkSort(chkGenClassListDoc.Checked And chkSort.Checked)
     End Sub
     ''' <summary>
     ''' ソート順指定チェックボックスによるコントロールの有効無効設定
