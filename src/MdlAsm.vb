@@ -19,7 +19,6 @@ Module MdlAsm
             '初期化
             Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(filename)
             Dim typeClassList() As System.Type = asm.GetTypes()
-            Dim subClassNest As Integer = Integer.MaxValue
             Dim asmClassList As List(Of ClsClassInfo) = New List(Of ClsClassInfo)
             Dim ntype As System.Type
             Dim aClassInfo As ClsClassInfo
@@ -1076,7 +1075,6 @@ Module MdlAsm
     End Sub
     'メソッドコメントの記入
     Sub setMethodInfo(ByVal str As String, ByVal summary As String, ByVal remarks As String, ByVal returns As String, ByVal fclist As List(Of ClsFieldInfo))
-        Dim minfo As New ClsMethodInfo
         'メソッド名から、メソッドを抜き取る
         str = str.Trim
         '　フル名称を取得
@@ -1154,7 +1152,6 @@ Module MdlAsm
     End Sub
 
     Sub setFieldInfo(ByVal str As String, ByVal summary As String, ByVal remarks As String)
-        Dim fldinfo As New ClsFieldInfo
         Dim fullname As String = str.Trim
         'クラス名とフィールドの分割
         Dim iclass As Integer = fullname.LastIndexOf(".")

@@ -815,9 +815,7 @@ L1:
 
                             Dim kako = 0
 
-                            Dim varObj As ClsObject
-
-                            varObj = getObjectInfo(sourceinfo, kako, True, True)
+                            getObjectInfo(sourceinfo, kako, True, True)
 
                             ' getObjectInfo leaves itokenlist past the whole expression. Stepping
                             ' back offsets the increment below, so the next token is not skipped.

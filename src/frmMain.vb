@@ -640,7 +640,7 @@ Public Class FrmMain
                                    BackgroundWorker1, _
                                    e, _
                                    argument.asmname, _
-                                   CType(e.Argument, typGenDocArgs).nmspace)
+                                   argument.nmspace)
 
     End Sub
 

@@ -5,7 +5,6 @@ Module MdlExcel
         Dim genClassListDocFileName As String
         Dim tplName As String
         Dim genName As String
-        Dim selectSheetIdx As Integer
         Dim xlapp As Excel.Application
         Dim xlbook As Excel.Workbook
         Dim xlbooks As Excel.Workbooks
@@ -22,7 +21,6 @@ Module MdlExcel
             End If
             'ドキュメントファイル名を取得する()
             genClassListDocFileName = My.Settings.genClassListDocFileName.Replace("%", name)
-            selectSheetIdx = 0
             tplName = My.Computer.FileSystem.CombinePath(System.Windows.Forms.Application.StartupPath, _
                                                          My.Settings.tplClassListFile)
             genName = My.Computer.FileSystem.CombinePath(genfolder, genClassListDocFileName)
@@ -1900,10 +1898,8 @@ Module MdlExcel
 
         Dim tlist As New List(Of clsHierchy)
 
-        Dim mlist As List(Of ClsMethodInfo)
         Dim midx As Integer
 
-        mlist = minfo.callmethodlist
         midx = 0
         ' The method itself is root index 0 at level 0. midx comes back as the deepest level and
         ' sets the width of the drawing.
