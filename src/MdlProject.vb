@@ -34,8 +34,8 @@ Module MdlProject
     Public gstartup As String = String.Empty                 ' スタートアップオブジェクト
     Public gVbNestKeywordlist As New List(Of String)        ' VB予約語ネスト
     Public gVbKeywordList As New List(Of String)            ' VB予約語テーブル
-    Public Const gNestA As Integer = 10
-    Public Const gNestb As Integer = 15
+    Public Const gLastNestOpenKeyword As Integer = 10       ' last block opener in gVbNestKeywordlist
+    Public Const gLastNestMiddleKeyword As Integer = 15     ' last of Case, Catch, Else, ElseIf, Finally
 
     ''' <summary>
     ''' These keyword tables stay empty until VBKeywordTabInit runs, and they are compared ignoring

@@ -1554,16 +1554,16 @@ Module MdlExcel
             Return prefixSpace(col) + slist(isrc)
         End If
         refstr = prefixSpace(col)
-        ' Keywords at index 10 or lower open a block: the line is printed at the current depth and
-        ' the depth rises by one. SELECT rises by two, because its Case lines sit one level in and
+        ' Keywords up to gLastNestOpenKeyword open a block: the line is printed at the current
+        ' depth and the depth rises by one. SELECT rises by two, because its Case lines sit one level in and
         ' its body another. For example, at col 1 the opening line gets 4 spaces and the following
         ' lines get 8.
-        If ireserve <= 10 Then
+        If ireserve <= MdlProject.gLastNestOpenKeyword Then
             col += 1
             If tokens(0).ToUpper() = "SELECT" Then
                 col += 1
             End If
-        ElseIf ireserve <= 15 Then
+        ElseIf ireserve <= MdlProject.gLastNestMiddleKeyword Then
             col -= 1
             refstr = prefixSpace(col)
             col += 1
