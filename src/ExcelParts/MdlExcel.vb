@@ -71,10 +71,10 @@ Module MdlExcel
             Finally
                 'Excelの開放
                 If xlbook IsNot Nothing Then xlbook.Close(False)
-                MRComObject(xlbook)
-                MRComObject(xlbooks)
+                ReleaseComObject(xlbook)
+                ReleaseComObject(xlbooks)
                 xlapp.Quit()
-                MRComObject(xlapp)
+                ReleaseComObject(xlapp)
                 'GC
                 GC.Collect()
             End Try
@@ -88,7 +88,7 @@ Module MdlExcel
 
 
     'COMオブジェクトの破棄処理
-    Friend Sub MRComObject(ByRef objCom As Object)
+    Friend Sub ReleaseComObject(ByRef objCom As Object)
         Dim count As Integer
         If (objCom Is Nothing) Then
             Return
@@ -222,7 +222,7 @@ Module MdlExcel
             gMessagelist.Add(ex.Message.ToString)
             Return False
         Finally
-            MRComObject(xlsheet)
+            ReleaseComObject(xlsheet)
         End Try
         Return True
     End Function
@@ -341,10 +341,10 @@ Module MdlExcel
             Finally
                 'Excelの開放
                 If xlbook IsNot Nothing Then xlbook.Close(False)
-                MRComObject(xlbook)
-                MRComObject(xlbooks)
+                ReleaseComObject(xlbook)
+                ReleaseComObject(xlbooks)
                 xlapp.Quit()
-                MRComObject(xlapp)
+                ReleaseComObject(xlapp)
                 'GC
                 GC.Collect()
             End Try
@@ -487,8 +487,8 @@ Module MdlExcel
 
                     For ivar As Integer = 0 To fieldlist.Count - 1
 
-                        Dim adrsstype As String
-                        Dim ifield As Integer
+                        Dim alarmMark As String
+                        Dim icol As Integer
 
                         '行番号設定
                         Try
@@ -529,24 +529,24 @@ Module MdlExcel
 
                         If dooutputdetail And My.Settings.DoGenClassReference Then
                             'リファレンス
-                            adrsstype = My.Settings.referenceAlarmChar
+                            alarmMark = My.Settings.referenceAlarmChar
 
                             Try
 
                                 For ical As Integer = 0 To fieldlist(ivar).calledClassList.Count - 1
                                     wstr = MdlProject.GetRefferenceName(fieldlist(ivar), ical)
-                                    ifield = MdlAsm.IndexOfListWithIndex(reflist, wstr)
+                                    icol = MdlAsm.IndexOfListWithIndex(reflist, wstr)
 
-                                    If ifield >= 0 Then
-                                        adrsstype = String.Empty
-                                        xlsheet.Range("CFreference").Offset(ivar + 1, ifield).Value = "○"
+                                    If icol >= 0 Then
+                                        alarmMark = String.Empty
+                                        xlsheet.Range("CFreference").Offset(ivar + 1, icol).Value = "○"
                                     End If
                                 Next
                             Catch ex As Exception
                             End Try
 
                             Try
-                                xlsheet.Range("CFalarm").Offset(ivar + 1, 0).Value = adrsstype
+                                xlsheet.Range("CFalarm").Offset(ivar + 1, 0).Value = alarmMark
                             Catch ex As Exception
                             End Try
 
@@ -566,7 +566,7 @@ Module MdlExcel
 
                     For imethod As Integer = 0 To methodlist.Count - 1
 
-                        Dim adrsstype As String
+                        Dim alarmMark As String
 
                         '行番号設定
                         Try
@@ -615,7 +615,7 @@ Module MdlExcel
                         If dooutputdetail And My.Settings.DoGenClassReference Then
 
                             'リファレンス
-                            adrsstype = My.Settings.referenceAlarmChar
+                            alarmMark = My.Settings.referenceAlarmChar
 
                             ' Constructors, Dispose, InitializeComponent and event handlers are
                             ' never flagged, since they are run without a call from inside the
@@ -625,38 +625,38 @@ Module MdlExcel
                                methodlist(imethod).name.ToUpper() = "DISPOSE" Or _
                                methodlist(imethod).name.ToUpper() = "INITIALIZECOMPONENT" Then
 
-                                adrsstype = String.Empty
+                                alarmMark = String.Empty
                             Else
 
                                 If MdlAsm.IndexOfEventListByMethodName(classlist(idx - 1).eventList, methodlist(imethod).name) >= 0 Then
-                                    adrsstype = String.Empty
+                                    alarmMark = String.Empty
                                 End If
                             End If
 
-                            Dim irow As Integer
-                            Dim msaiid As String
+                            Dim icol As Integer
+                            Dim referenceMark As String
 
                             Try
-                                msaiid = "○"
+                                referenceMark = "○"
                                 ' ？ replaces ○ in every matrix cell of a method whose panicFlag is
                                 ' set.
                                 If methodlist(imethod).panicFlag Then
-                                    msaiid = "？"
+                                    referenceMark = "？"
                                 End If
                                 For imcal As Integer = 0 To methodlist(imethod).calledmethodlist.Count - 1
                                     wstr = MdlProject.GetRefferenceNameByMethod(methodlist(imethod).calledmethodlist(imcal).classname, methodlist(imethod).calledmethodlist(imcal).methodno)
 
-                                    irow = MdlAsm.IndexOfListWithIndex(reflist, wstr)
-                                    If irow >= 0 Then
-                                        adrsstype = String.Empty
-                                        xlsheet.Range("CMreference").Offset(imethod + 1, irow).Value = msaiid
+                                    icol = MdlAsm.IndexOfListWithIndex(reflist, wstr)
+                                    If icol >= 0 Then
+                                        alarmMark = String.Empty
+                                        xlsheet.Range("CMreference").Offset(imethod + 1, icol).Value = referenceMark
                                     End If
                                 Next
                             Catch ex As Exception
                             End Try
 
                             Try
-                                xlsheet.Range("CMalarm").Offset(imethod + 1, 0).Value = adrsstype
+                                xlsheet.Range("CMalarm").Offset(imethod + 1, 0).Value = alarmMark
                             Catch ex As Exception
                             End Try
 
@@ -842,7 +842,7 @@ Module MdlExcel
             ' The result is then the default False. Finally still releases the sheet.
             Exit Function
         Finally
-            MRComObject(xlsheet)
+            ReleaseComObject(xlsheet)
 
         End Try
         Return True
@@ -1280,11 +1280,11 @@ Module MdlExcel
                 gMessagelist.Add("メソッド詳細シートの新規作成処理で失敗しました。")
                 gMessagelist.Add(inex.Message.ToString())
                 xlapp.DisplayAlerts = False
-                MRComObject(xlsheet)
+                ReleaseComObject(xlsheet)
                 xlbook.Save()
                 xlapp.DisplayAlerts = True
                 xlbook.Close(False)
-                MRComObject(xlbook)
+                ReleaseComObject(xlbook)
                 GC.Collect()
                 ' xlbook is ByRef, so the caller's variable now holds the reopened workbook, and
                 ' the caller's Finally closes this one. pageNo is not rolled back, so the retry
@@ -1506,7 +1506,7 @@ Module MdlExcel
             gmessageStyle = MsgBoxStyle.Critical
             Return False
         Finally
-            MRComObject(xlsheet)
+            ReleaseComObject(xlsheet)
         End Try
         Return True
     End Function
@@ -1613,31 +1613,31 @@ Module MdlExcel
 
         Dim minfo As ClsMethodInfo
         Dim refclass As ClsClassInfo
-        Dim portmethodlist As New List(Of ClsMethodInfo)
+        Dim uniquelist As New List(Of ClsMethodInfo)
 
         '重複するメソッドを除く
         For icmlist As Integer = 0 To mlist.Count - 1
 
             minfo = mlist(icmlist)
-            ' Entries that GetIndexOfMethodNo already finds in portmethodlist are skipped, so each
+            ' Entries that GetIndexOfMethodNo already finds in uniquelist are skipped, so each
             ' method is listed once. Sorting then applies to this copy, not to mlist.
-            If GetIndexOfMethodNo(portmethodlist, minfo) < 0 Then
-                portmethodlist.Add(minfo)
+            If GetIndexOfMethodNo(uniquelist, minfo) < 0 Then
+                uniquelist.Add(minfo)
             End If
         Next
 
 
         If dosort Then
-            portmethodlist.Sort(AddressOf MdlAsm.SortMethodByName)
+            uniquelist.Sort(AddressOf MdlAsm.SortMethodByName)
         End If
 
 
-        If portmethodlist.Count > 0 And dogen = True Then
+        If uniquelist.Count > 0 And dogen = True Then
             'コールしているメソッドがあればファイルへ出力
-            If InsertRows("M" & subcode & "No", portmethodlist.Count, xlSheet, xlapp) Then
+            If InsertRows("M" & subcode & "No", uniquelist.Count, xlSheet, xlapp) Then
                 'メソッドがあれば
 
-                For imlist As Integer = 0 To portmethodlist.Count - 1
+                For imlist As Integer = 0 To uniquelist.Count - 1
                     '行番号設定
                     Try
                         xlSheet.Range("M" & subcode & "No").Offset(imlist + 1, 0).Value = imlist + 1
@@ -1647,7 +1647,7 @@ Module MdlExcel
                     'クラス名
                     Try
                         HyperlinksClassMethod2(xlbook, xlapp, _
-                                                   portmethodlist(imlist).classname, -1, portmethodlist(imlist).classname, True, xlSheet, _
+                                                   uniquelist(imlist).classname, -1, uniquelist(imlist).classname, True, xlSheet, _
                                                    "M" & subcode & "Class", _
                                                    imlist + 1, _
                                                    0)
@@ -1659,10 +1659,10 @@ Module MdlExcel
                         refclass = Nothing
                         ' The shown name comes from the target class's methodList at methodno. If
                         ' the class is not in gClassList, the method cell stays blank.
-                        If getClassInfo(gClassList, portmethodlist(imlist).classname, refclass) Then
+                        If getClassInfo(gClassList, uniquelist(imlist).classname, refclass) Then
                             HyperlinksClassMethod2(xlbook, xlapp, _
-                                                       portmethodlist(imlist).classname, portmethodlist(imlist).methodno, _
-                                                       refclass.methodList(portmethodlist(imlist).methodno).shortName, My.Settings.DoGenMethodDoc, xlSheet, _
+                                                       uniquelist(imlist).classname, uniquelist(imlist).methodno, _
+                                                       refclass.methodList(uniquelist(imlist).methodno).shortName, My.Settings.DoGenMethodDoc, xlSheet, _
                                                        "M" & subcode & "method", _
                                                        imlist + 1, _
                                                        0)
@@ -1673,7 +1673,7 @@ Module MdlExcel
 
                     '概説
                     Try
-                        xlSheet.Range("M" & subcode & "Summary").Offset(imlist + 1, 0).Value = "'" & portmethodlist(imlist).summary
+                        xlSheet.Range("M" & subcode & "Summary").Offset(imlist + 1, 0).Value = "'" & uniquelist(imlist).summary
                     Catch ex As Exception
                     End Try
 
@@ -1718,12 +1718,12 @@ Module MdlExcel
         EntryClassHierarchyName(clist, tlist, False, nmspace)
         EntryClassHierarchySubClassIndex(tlist, False)
 
-        Dim worklist As clsHierchy
+        Dim workitem As clsHierchy
         ' The startup class is attached to the root first, so it gets seq 1 on level 1 and is
         ' drawn at the top. The loop below skips it so it is not added twice.
         For i As Integer = 1 To tlist.Count - 1
-            worklist = tlist(i)
-            If worklist.name.ToUpper = gstartup.ToUpper() Then
+            workitem = tlist(i)
+            If workitem.name.ToUpper = gstartup.ToUpper() Then
                 tlist(0).childIndex.Add(i)
                 Exit For
             End If
@@ -1733,13 +1733,13 @@ Module MdlExcel
         ' Every unmarked class becomes a top-level child of the root.
         For i As Integer = 1 To tlist.Count - 1
 
-            worklist = tlist(i)
-            If worklist.loopflg Then
-                worklist.loopflg = False
-                tlist(i) = worklist
+            workitem = tlist(i)
+            If workitem.loopflg Then
+                workitem.loopflg = False
+                tlist(i) = workitem
             Else
                 '起動はroot固定
-                If worklist.name.ToUpper = gstartup.ToUpper() Then
+                If workitem.name.ToUpper = gstartup.ToUpper() Then
                 Else
                     tlist(0).childIndex.Add(i)
 
@@ -2004,7 +2004,7 @@ Module MdlExcel
 
             Next
 
-            MRComObject(lshape)
+            ReleaseComObject(lshape)
 
 
             'リンクを置く
@@ -2025,14 +2025,14 @@ Module MdlExcel
                                         ByVal xlapp As Excel.Application) As Boolean
         Dim litem As clsHierchy
         Dim ichil As Integer
-        Dim lrs As Excel.ShapeRange = Nothing
-        Dim lrd As Excel.ShapeRange = Nothing
+        Dim childRange As Excel.ShapeRange = Nothing
+        Dim parentRange As Excel.ShapeRange = Nothing
         Dim lshape As Excel.Shape = Nothing
-        Dim levels As Integer
+        Dim level As Integer
 
         Try
 
-            levels = hlist(idx).level
+            level = hlist(idx).level
             ' This is a visited mark. Each node draws its outgoing connectors only once, even when
             ' several parents lead to it.
             If hlist(idx).loopflg Then
@@ -2048,24 +2048,24 @@ Module MdlExcel
 
                 ichil = hlist(idx).childIndex(i)
                 litem = hlist(ichil)
-                Dim levelUp As Integer = litem.level
+                Dim childLevel As Integer = litem.level
 
-                lrd = Nothing
-                lrs = Nothing
+                parentRange = Nothing
+                childRange = Nothing
                 Try
 
-                    lrd = xlsheet.Shapes.Range("H_" & CStr(idx))
-                    lrs = xlsheet.Shapes.Range("H_" & CStr(ichil))
+                    parentRange = xlsheet.Shapes.Range("H_" & CStr(idx))
+                    childRange = xlsheet.Shapes.Range("H_" & CStr(ichil))
 
                 Catch ex As Exception
 
                 End Try
 
-                If lrd IsNot Nothing AndAlso lrs IsNot Nothing Then
+                If parentRange IsNot Nothing AndAlso childRange IsNot Nothing Then
                     ' A child on a deeper level gets a straight arrow and is recursed into. A
                     ' child on the same or a shallower level is a back reference: it gets an elbow
                     ' arrow and is not followed.
-                    If levelUp > levels Then
+                    If childLevel > level Then
                         lshape = xlsheet.Shapes.AddConnector( _
                             type:=Office.MsoConnectorType.msoConnectorStraight, _
                             beginX:=0, beginY:=0, endX:=20, endY:=20)
@@ -2080,14 +2080,14 @@ Module MdlExcel
                     ' EndConnect attach the ends to the parent's and child's shapes and move the
                     ' connector there. The shapes are found by the names "H_" & index set in
                     ' OutPutHierarchy.
-                    lshape.ConnectorFormat.BeginConnect(lrd.Item(1), 4)
-                    lshape.ConnectorFormat.EndConnect(lrs.Item(1), 2)
+                    lshape.ConnectorFormat.BeginConnect(parentRange.Item(1), 4)
+                    lshape.ConnectorFormat.EndConnect(childRange.Item(1), 2)
 
                 End If
-                MRComObject(lshape)
-                MRComObject(lrd)
-                MRComObject(lrs)
-                If levelUp > levels AndAlso hlist(ichil).childIndex.Count > 0 Then
+                ReleaseComObject(lshape)
+                ReleaseComObject(parentRange)
+                ReleaseComObject(childRange)
+                If childLevel > level AndAlso hlist(ichil).childIndex.Count > 0 Then
                     OutputHierachyReference(hlist, ichil, xlsheet, xlapp)
                 End If
             Next
@@ -2100,9 +2100,9 @@ Module MdlExcel
             Return False
 
         Finally
-            MRComObject(lshape)
-            MRComObject(lrd)
-            MRComObject(lrs)
+            ReleaseComObject(lshape)
+            ReleaseComObject(parentRange)
+            ReleaseComObject(childRange)
 
         End Try
 
@@ -2289,20 +2289,20 @@ Module MdlExcel
     End Function
 
     'ロングメソッド名を取得する関数
-    Public Function getLongMethodName(ByVal mlist As ClsMethodInfo) As String
+    Public Function getLongMethodName(ByVal minfo As ClsMethodInfo) As String
 
         Dim retstr As String
         Dim bcstr As String
-        Dim [cstr] As String
-        retstr = mlist.name
+        Dim paramname As String
+        retstr = minfo.name
         bcstr = "("
         ' The result looks like "Init(a,b)". A method without parameters gives "Init()".
-        For ipl As Integer = 0 To mlist.paramList.Count - 1
+        For ipl As Integer = 0 To minfo.paramList.Count - 1
             If ipl > 0 Then
                 bcstr = bcstr & ","
             End If
-            [cstr] = GetLastWord(mlist.paramList(ipl).name)
-            bcstr = bcstr & [cstr]
+            paramname = GetLastWord(minfo.paramList(ipl).name)
+            bcstr = bcstr & paramname
         Next
         bcstr = bcstr & ")"
         Return retstr + bcstr
