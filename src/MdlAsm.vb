@@ -925,9 +925,9 @@ Module MdlAsm
         Dim sfparam() As String = shortname.Split("."c)
         If sfparam.Length > flparam.Length Then Return (False)
         For iparam As Integer = 0 To sfparam.Length - 1
-            Dim ifl As Integer = sfparam.Length - 1 - iparam
-            Dim isf As Integer = flparam.Length - 1 - iparam
-            If GetLastWord(flparam(isf)).ToUpper <> getSystemTypeFromVBType(sfparam(ifl)).ToUpper Then
+            Dim isf As Integer = sfparam.Length - 1 - iparam
+            Dim ifl As Integer = flparam.Length - 1 - iparam
+            If GetLastWord(flparam(ifl)).ToUpper <> getSystemTypeFromVBType(sfparam(isf)).ToUpper Then
                 Return (False)
             End If
         Next

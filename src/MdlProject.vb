@@ -367,10 +367,10 @@ Module MdlProject
                 GoTo L1
             End If
 
-            ' kako doubles as the start token for checkItemReference. A value of -1 skips the
+            ' startToken is where checkItemReference starts. A value of -1 skips the
             ' member reference check for this line and 0 checks the whole line. After a Handles
             ' clause it holds the index of Handles, so only the event names are checked.
-            Dim kako As Integer = -1                                ' Handles句中カッコ数
+            Dim startToken As Integer = -1                                ' Handles句中カッコ数
             ' The branches test states in a fixed order: before the first type declaration, no
             ' type open, inside an Enum, inside a type but outside a method, and inside a method.
             ' Moving the Enum test below the method test changes which handler sees Enum member
@@ -398,13 +398,13 @@ Module MdlProject
                 If checkWhetherDeclareFunctionStatement(gSourceInfo) Then   ' Function、Sub宣言ステートメントかのチェック
                     gSourceInfo.withlist.Clear()                ' WithListをクリア
 
-                    kako = indexOfKeywordList(gSourceInfo.tokenlist, "Handles")   ' Handles句があるかどうか
+                    startToken = indexOfKeywordList(gSourceInfo.tokenlist, "Handles")   ' Handles句があるかどうか
 
                     '   Handles句がある場合はイベント情報テーブルにイベントを追加
-                    If kako >= 0 And pass = 1 Then
+                    If startToken >= 0 And pass = 1 Then
                         ' Events are added on pass 1 only, so later passes over the same file do
                         ' not add the same handler again.
-                        eventInfoEntry(gSourceInfo, kako + 1)
+                        eventInfoEntry(gSourceInfo, startToken + 1)
                     End If
                 Else
                     If endProgramStatement(gSourceInfo) Then    ' プログラム終端宣言ステートメントかのチェック
@@ -415,7 +415,7 @@ Module MdlProject
                         GoTo L0 ' プログラム宣言処理完了の場合は次行
                     End If
 
-                    kako = 0
+                    startToken = 0
                     declareClassFieldStatement(gSourceInfo)  ' フィールド宣言ステートメントかのチェック
                 End If
             Else                                                        ' 上記に該当しない場合
@@ -423,7 +423,7 @@ Module MdlProject
                     GoTo L0 ' Function、Sub終端宣言処理完了の場合は次行
                 End If
 
-                kako = 0
+                startToken = 0
                 insertLocalVer(gSourceInfo)
             End If
 
@@ -432,8 +432,8 @@ Module MdlProject
 L0:
             If pass > 1 Then
                 CheckClassReference(gSourceInfo)                     ' クラス全参照チェック
-                If kako >= 0 Then
-                    checkItemReference(gSourceInfo, kako)        ' 項目参照チェック
+                If startToken >= 0 Then
+                    checkItemReference(gSourceInfo, startToken)        ' 項目参照チェック
                 End If
             End If
 
@@ -2091,8 +2091,8 @@ L1:
             Return True
         End If
 
-        Dim seeAll As Boolean
-        seeAll = False
+        Dim foundMember As Boolean
+        foundMember = False
         For i = 0 To classlist.Count - 1
             Dim classinfo2 As ClsClassInfo = classlist(i)
             Dim retatr As System.Reflection.TypeAttributes = classinfo2.attributes
@@ -2102,17 +2102,17 @@ L1:
                 sourceinfo.fieldtype = classinfo2.fullName
                 bret = searchFieldList(classinfo2.fieldList, sourceinfo.tokens(sourceinfo.itokens), sourceinfo)
                 If bret Then
-                    seeAll = True
+                    foundMember = True
                     Exit For
                 End If
                 bret = searchMethodList(classinfo2.methodList, sourceinfo.tokens(sourceinfo.itokens), sourceinfo, argnum)
                 If bret Then
-                    seeAll = True
+                    foundMember = True
                     Exit For
                 End If
             End If
         Next
-        If Not seeAll Then
+        If Not foundMember Then
             Return False
         End If
 

@@ -691,7 +691,7 @@ Public Class FrmMain
         ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
 
         Dim msg As String = String.Empty
-        Dim hasFoundError As Boolean = False
+        Dim hasSucceeded As Boolean = False
 
         ' Error is checked before Cancelled, so an exception is reported even when a cancel was
         ' also requested.
@@ -710,7 +710,7 @@ Public Class FrmMain
                 msg = "クラス仕様書を生成しました。"
                 ' This flag is True only when the run ended with no error, no cancel and no queued
                 ' message. Auto-close below depends on it.
-                hasFoundError = True
+                hasSucceeded = True
             Else
                 msg = "クラス仕様書の生成処理を終了しました。"
             End If
@@ -728,7 +728,7 @@ Public Class FrmMain
 
         tssProgress.Visible = False
 
-        If chkAutoClose.Checked = True And hasFoundError = True Then
+        If chkAutoClose.Checked = True And hasSucceeded = True Then
             ' This handler can run inside the Application.DoEvents of a progress report, and Mono
             ' loses the exit of a main form closed there, so a timer closes it from the message loop.
             Dim closer As New Timer With {.Interval = 100}

@@ -6,10 +6,10 @@ Module MdlMessage
     ''' Every message, including the last, ends with CR+LF; an empty list gives an empty string.
     ''' </summary>
     Public Function GetMessageString() As String
-        Dim Rnt As String = String.Empty
+        Dim retstr As String = String.Empty
         For loopi As Integer = 0 To gMessagelist.Count - 1
-            Rnt &= gMessagelist.Item(loopi) & ControlChars.NewLine
+            retstr &= gMessagelist.Item(loopi) & ControlChars.NewLine
         Next
-        Return Rnt
+        Return retstr
     End Function
 End Module
