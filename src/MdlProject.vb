@@ -370,7 +370,7 @@ Module MdlProject
             ' startToken is where checkItemReference starts. A value of -1 skips the
             ' member reference check for this line and 0 checks the whole line. After a Handles
             ' clause it holds the index of Handles, so only the event names are checked.
-            Dim startToken As Integer = -1                                ' Handles句中カッコ数
+            Dim startToken As Integer = -1                          ' Handles句中カッコ数
             ' The branches test states in a fixed order: before the first type declaration, no
             ' type open, inside an Enum, inside a type but outside a method, and inside a method.
             ' Moving the Enum test below the method test changes which handler sees Enum member
@@ -398,7 +398,7 @@ Module MdlProject
                 If checkWhetherDeclareFunctionStatement(gSourceInfo) Then   ' Function、Sub宣言ステートメントかのチェック
                     gSourceInfo.withlist.Clear()                ' WithListをクリア
 
-                    startToken = indexOfKeywordList(gSourceInfo.tokenlist, "Handles")   ' Handles句があるかどうか
+                    startToken = indexOfKeywordList(gSourceInfo.tokenlist, "Handles") ' Handles句があるかどうか
 
                     '   Handles句がある場合はイベント情報テーブルにイベントを追加
                     If startToken >= 0 And pass = 1 Then
@@ -433,7 +433,7 @@ L0:
             If pass > 1 Then
                 CheckClassReference(gSourceInfo)                     ' クラス全参照チェック
                 If startToken >= 0 Then
-                    checkItemReference(gSourceInfo, startToken)        ' 項目参照チェック
+                    checkItemReference(gSourceInfo, startToken)  ' 項目参照チェック
                 End If
             End If
 
